@@ -130,6 +130,7 @@ Partial Class NTMForNVDAWindow
         Me.Controls.Add(Me.lstDIR)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Fixed3D
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.Name = "NTMForNVDAWindow"
         Me.Text = "NTM For NVDA"

@@ -259,4 +259,13 @@ help:
         ' Handles F1 for the whole form by opening the readme.
         Call btnHelp_Click(sender, hlpevent)
     End Sub
+
+    Private Sub helpKey(ByVal sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        ' Mono raises no HelpRequested for F1, so the key opens the readme here. Handled keeps Windows
+        ' from raising HelpRequested as well.
+        If e.KeyCode = Keys.F1 Then
+            e.Handled = True
+            Call btnHelp_Click(sender, e)
+        End If
+    End Sub
 End Class
