@@ -10,7 +10,7 @@ Friend Class Dialogs
 
     Public ReadOnly Captions As New List(Of String)
     Public ReadOnly Config As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "app\data")
-    Public Window As NTMForNVDAWindow
+    Private window As NTMForNVDAWindow
     Private ReadOnly answers As Queue(Of DialogResult)
     Private ReadOnly answered As New List(Of Form)
     Private ReadOnly nvda As Process
@@ -46,9 +46,9 @@ Friend Class Dialogs
 
     ''' <summary>Shows the main window; its Load runs as at the start.</summary>
     Public Function Show() As NTMForNVDAWindow
-        Window = New NTMForNVDAWindow()
-        Window.Show()
-        Return Window
+        window = New NTMForNVDAWindow()
+        window.Show()
+        Return window
     End Function
 
     ''' <summary>
@@ -83,7 +83,7 @@ Friend Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
-        If Window IsNot Nothing Then Window.Dispose()
+        If window IsNot Nothing Then window.Dispose()
         If nvda IsNot Nothing Then
             nvda.Kill()
             nvda.WaitForExit()

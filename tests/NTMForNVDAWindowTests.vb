@@ -67,7 +67,7 @@ Public Class NTMForNVDAWindowTests
     Public Sub Add_ExtractsTheChosenZipIntoTheems()
         Using dialogs As New Dialogs(True, DialogResult.OK, DialogResult.Yes)
             Dim window = dialogs.Show()
-            window.ofdZip.FileName = MakeZip(dialogs, "new")
+            window.ofdZip.FileName = MakeZip(dialogs)
             window.btnAdd.PerformClick()
             Assert.Equal({window.ofdZip.Title, "Theem Installation", "congratulations"}, dialogs.Captions)
             Assert.Equal("new", File.ReadAllText(Path.Combine(dialogs.Theems, "Dark", "theem.txt")))
@@ -80,7 +80,7 @@ Public Class NTMForNVDAWindowTests
             Dim window = dialogs.Show()
             Directory.CreateDirectory(Path.Combine(dialogs.Theems, "Dark"))
             File.WriteAllText(Path.Combine(dialogs.Theems, "Dark", "theem.txt"), "old")
-            window.ofdZip.FileName = MakeZip(dialogs, "new")
+            window.ofdZip.FileName = MakeZip(dialogs)
             window.btnAdd.PerformClick()
             Assert.Equal({window.ofdZip.Title, "Theem Installation", "confirmation ", "congratulations"}, dialogs.Captions)
             Assert.Equal("new", File.ReadAllText(Path.Combine(dialogs.Theems, "Dark", "theem.txt")))
@@ -161,11 +161,11 @@ Public Class NTMForNVDAWindowTests
         End Using
     End Sub
 
-    ''' <summary>A theem zip as users get them: its top folder, Dark, holds the theem's files.</summary>
-    Private Shared Function MakeZip(ByVal dialogs As Dialogs, ByVal content As String) As String
+    ''' <summary>A theem zip as users get them: its top folder, Dark, holds the theem's file.</summary>
+    Private Shared Function MakeZip(ByVal dialogs As Dialogs) As String
         Dim zipPath As String = Path.Combine(Path.GetDirectoryName(dialogs.Config), "Dark.zip")
         Using zip As New Ionic.Zip.ZipFile()
-            zip.AddEntry("Dark/theem.txt", content)
+            zip.AddEntry("Dark/theem.txt", "new")
             zip.Save(zipPath)
         End Using
         Return zipPath
