@@ -29,10 +29,10 @@ help:
         If Not (Directory.Exists(UserTheem)) Then
             If MessageBox.Show("No theems folder found in your NVDA config directory do you want to create it now?", "set up wizerd", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 Directory.CreateDirectory(UserTheem)
+            Else
+                Exit Sub
             End If
         End If
-        ' GetDirectories throws if the folder is still missing, for example after the user answers
-        ' No above.
         Dim theem() As String = Directory.GetDirectories(UserTheem)
         If theem.Length = 0 Then
             lstDIR.Items.Clear()
@@ -56,8 +56,7 @@ help:
         Dim DefaultTheemPath = My.Computer.FileSystem.CombinePath(examplesPath, "Default.zip")
         Try
             ' This runs on every launch and overwrites any existing Default files. A missing
-            ' archive throws from ZipFile.Read and reaches the Catch below. Errors per entry are
-            ' swallowed inside ZipExtract.
+            ' archive, or an entry that fails to extract, reaches the Catch below.
             ZipExtract(DefaultTheemPath, UserTheem)
         Catch ex As Exception
             MessageBox.Show("Can not install default theem into your theems directory, make sure the file: " + DefaultTheemPath + " is exist, and try again.", "Default theem can not be found", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -78,7 +77,7 @@ help:
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
-        Dim exist() As String = Directory.GetDirectories(UserTheem)
+        Dim exist() As String = If(Directory.Exists(UserTheem), Directory.GetDirectories(UserTheem), New String() {})
             If exist.Length = 0 Then
                 MessageBox.Show("There is no any theem installed in theems directory", "No theem to delete", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 lstDIR.Items.Clear()
@@ -94,9 +93,9 @@ help:
                 ' check if theem is in use
                 If File.Exists(iniFile) Then
                     Dim content As String = My.Computer.FileSystem.ReadAllText(iniFile)
-                    ' Must match the format written in btnUse_Click: the theme name followed by
-                    ' two backslash characters.
-                    If content.EndsWith(lstDIR.SelectedItem & "\\") Then
+                    ' Must match the format written in btnUse_Click: the theme name between two pairs
+                    ' of backslash characters.
+                    If content.EndsWith("\\" & lstDIR.SelectedItem & "\\") Then
                         MessageBox.Show("Can not delete theem, this theem is currentlyin use", "THEEM IS IN USE", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End If
@@ -139,11 +138,19 @@ help:
                         Next
                         MessageBox.Show("The theem was instald successfully", "congratulations", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Using
-                Catch ex As Ionic.Zip.ZipException
+                Catch ex As Ionic.Zip.ZipException When Ionic.Zip.ZipFile.IsZipFile(selectedFile, True)
+                    ' The zip reads and extracts whole, so the exception came from a file that is
+                    ' already there.
                     If MessageBox.Show("This theem is already exist, do you want to update it?", "confirmation ", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                        ZipExtract(selectedFile, UserTheem)
-                        MessageBox.Show("The theem was instald successfully", "congratulations", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Try
+                            ZipExtract(selectedFile, UserTheem)
+                            MessageBox.Show("The theem was instald successfully", "congratulations", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Catch exception As System.Exception
+                            MessageBox.Show("Can not install theem from the file: " + selectedFile, "Theem can not be installed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End Try
                     End If
+                Catch ex As Exception
+                    MessageBox.Show("Can not install theem from the file: " + selectedFile, "Theem can not be installed", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
         End If
@@ -238,11 +245,10 @@ help:
         Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(ArchivePath)
             Try
                 For Each ZipEntry As Ionic.Zip.ZipEntry In zip
-                    ' Exceptions here are swallowed, but a failure in ZipFile.Read above still
-                    ' reaches the caller.
                     ZipEntry.Extract(ExtractionPath, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
                 Next
             Catch exception As System.Exception
+                Throw
             End Try
         End Using
     End Sub

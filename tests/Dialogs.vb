@@ -63,6 +63,8 @@ Friend Class Dialogs
     End Sub
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        ' Mono shows the same file dialog form again at the next Add.
+        answered.RemoveAll(Function(dialog) Not dialog.Visible)
         For Each dialog As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If TypeOf dialog Is NTMForNVDAWindow OrElse answered.Contains(dialog) Then Continue For
             answered.Add(dialog)

@@ -64,12 +64,14 @@ Public Class NTMForNVDAWindowTests
     End Sub
 
     <Fact>
-    Public Sub Add_ExtractsTheChosenZipIntoTheems()
-        Using dialogs As New Dialogs(True, DialogResult.OK, DialogResult.Yes)
+    Public Sub Add_ExtractsTheChosenZipIntoTheems_AndRefusesAFileThatIsNoZip()
+        Using dialogs As New Dialogs(True, DialogResult.OK, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.Yes, DialogResult.Yes)
             Dim window = dialogs.Show()
             window.ofdZip.FileName = MakeZip(dialogs)
             window.btnAdd.PerformClick()
-            Assert.Equal({window.ofdZip.Title, "Theem Installation", "congratulations"}, dialogs.Captions)
+            File.WriteAllText(window.ofdZip.FileName, "no zip")
+            window.btnAdd.PerformClick()
+            Assert.Equal({window.ofdZip.Title, "Theem Installation", "congratulations", window.ofdZip.Title, "Theem Installation", "Theem can not be installed"}, dialogs.Captions)
             Assert.Equal("new", File.ReadAllText(Path.Combine(dialogs.Theems, "Dark", "theem.txt")))
         End Using
     End Sub
