@@ -65,7 +65,7 @@ Public Class NTMForNVDAWindowTests
 
     <Fact>
     Public Sub Add_ExtractsTheChosenZipIntoTheems_AndRefusesAFileThatIsNoZip()
-        Using dialogs As New Dialogs(True, DialogResult.OK, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.Yes, DialogResult.Yes)
+        Using dialogs As New Dialogs(True, DialogResult.OK, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
             Dim window = dialogs.Show()
             window.ofdZip.FileName = MakeZip(dialogs)
             window.btnAdd.PerformClick()
