@@ -16,13 +16,13 @@ Public Class NTMForNVDAWindow
     Dim selectedTheem As String
     Dim iniFile As String = My.Computer.FileSystem.CombinePath(userConfig, "theem.ntm")
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub NTMForNVDAWindow_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Any error during startup jumps to the end, silently skipping the remaining steps.
-        On Error GoTo help
+        On Error GoTo skipRest
         CheckIfNVDARunning()
         setupTheems()
         reloadTheem()
-help:
+skipRest:
     End Sub
     Private Sub reloadTheem()
         lstDIR.Items.Clear()
@@ -71,7 +71,7 @@ help:
             End If
         Next
         MessageBox.Show("NVDA is not running, please run it first, and then try again", "NVDA is not running", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        ' Application.Exit returns to the caller, so Form1_Load still runs setupTheems and
+        ' Application.Exit returns to the caller, so NTMForNVDAWindow_Load still runs setupTheems and
         ' reloadTheem after this.
         Application.Exit()
     End Sub
