@@ -65,8 +65,8 @@ skipRest:
     End Sub
 
     Private Sub CheckIfNVDARunning()
-        For Each X As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses
-            If X.ProcessName.ToLower = "nvda" Then
+        For Each runningProcess As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses
+            If runningProcess.ProcessName.ToLower = "nvda" Then
                 Exit Sub
             End If
         Next
@@ -179,9 +179,9 @@ skipRest:
             Try
 
                 ' False truncates the file, so it only ever holds the one active path.
-                Dim Lines As New StreamWriter(iniFile, False)
-                Lines.Write(selecTheem)
-                Lines.Close()
+                Dim writer As New StreamWriter(iniFile, False)
+                writer.Write(selecTheem)
+                writer.Close()
 
             Catch ex As Exception
                 If MessageBox.Show("Can not write to file: " & iniFile & ". make sure the path is writable and accessable", "Can not write to file: ", MessageBoxButtons.RetryCancel, MessageBoxIcon.Error) = Windows.Forms.DialogResult.Retry Then
