@@ -87,7 +87,7 @@ skipRest:
             MessageBox.Show("Select a theem to delete first", "No theem selected", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
-        selectedTheem = My.Computer.FileSystem.CombinePath(UserTheem, CStr(lstDIR.SelectedItem))
+        selectedTheem = My.Computer.FileSystem.CombinePath(UserTheem, lstDIR.SelectedItem)
         If Directory.Exists(selectedTheem) Then
             If MessageBox.Show("Are you sure you want to delete this theem: " & lstDIR.SelectedItem & ", this can not be reverse", "are you sure", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 ' check if theem is in use
@@ -199,8 +199,7 @@ skipRest:
     ''' giving "C:\\x\\theems\\".
     ''' </summary>
     Private Function ConvertPath(ByVal Path As String) As String
-        Dim tmpPath As String = Path
-        Dim ary As String() = tmpPath.Split("\")
+        Dim ary As String() = Path.Split("\")
         Dim length As Integer = ary.Length
         Array.Reverse(ary)
         Dim cnt As Integer = 1
@@ -213,7 +212,7 @@ skipRest:
             sb.Append(ary(length - cnt) & "\\")
             cnt = cnt + 1
         Loop
-        Return (sb.ToString)
+        Return sb.ToString
     End Function
 
     Private Sub btnAbout_Click(sender As System.Object, e As System.EventArgs) Handles btnAbout.Click
@@ -257,7 +256,7 @@ skipRest:
         Select Case e.KeyCode
             Case Keys.Enter
                 ' The Enter key in the list acts like the Use button.
-                Call btnUse_Click((sender), (e))
+                Call btnUse_Click(sender, e)
         End Select
     End Sub
 
